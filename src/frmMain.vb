@@ -395,9 +395,9 @@ Public Class frmMain
 
     Private Sub tbxAppPath_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbxAppPath.TextChanged
         On Error Resume Next
-        ' Assigning Text here re-raises this handler. The nested pass finds nothing left to
-        ' replace.
-        tbxAppPath.Text = Replace(tbxAppPath.Text, "/", "\")
+        ' Text is assigned only when there is a slash to replace: assigning it re-raises this
+        ' handler, under Mono even when the text stays the same.
+        If InStr(tbxAppPath.Text, "/") Then tbxAppPath.Text = Replace(tbxAppPath.Text, "/", "\")
         ' The setter's own Text assignment raises TextChanged again. ChangeLock set to "true"
         ' stops that from looping.
         If tbxAppPath.Text <> "" And Not StartingUP And ChangeLock <> "true" Then
@@ -429,7 +429,7 @@ Public Class frmMain
 
     Private Sub tbxVirtPath_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbxVirtPath.TextChanged
         On Error Resume Next
-        tbxVirtPath.Text = Replace(tbxVirtPath.Text, "\", "/")
+        If InStr(tbxVirtPath.Text, "\") Then tbxVirtPath.Text = Replace(tbxVirtPath.Text, "\", "/")
         If tbxVirtPath.Text <> "" And Not StartingUP And ChangeLock <> "true" Then
             ChangeLock = "true"
             VirtRoot = tbxVirtPath.Text
