@@ -99,7 +99,6 @@ Public Class Server
                 Dim headBytes = Text.Encoding.ASCII.GetBytes(head)
                 stream.Write(headBytes, 0, headBytes.Length)
                 stream.Write(body, 0, body.Length)
-                stream.Flush()
                 stream.Close()
             End Using
         Catch ex As Exception

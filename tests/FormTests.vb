@@ -1,9 +1,9 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Drives frmMain as the program does. The tests share the registry key and the ports, so they
 ''' run one at a time, each from a registry without the key.
 ''' </summary>
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class FormTests
 
     Private Const KeyPath As String = "Software\Selravio\WebServer"
