@@ -113,7 +113,7 @@ Public Class Server
     Private Function MapPath(url As String) As String
         Dim urlPath = Uri.UnescapeDataString(Split(url, "?")(0))
         Dim root = virtualPath.TrimEnd("/"c)
-        If Not urlPath.StartsWith(root & "/", StringComparison.OrdinalIgnoreCase) AndAlso Not String.Equals(urlPath, root, StringComparison.OrdinalIgnoreCase) Then Return Nothing
+        If Not (urlPath & "/").StartsWith(root & "/", StringComparison.OrdinalIgnoreCase) Then Return Nothing
         Dim local = Path.Combine(physicalPath, urlPath.Substring(root.Length).TrimStart("/"c))
         If IO.File.Exists(local) Then Return local
         For Each index In {"index.html", "default.htm"}
