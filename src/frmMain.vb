@@ -417,10 +417,12 @@ Public Class frmMain
 
             i = CInt(tbxPort.Text)
             ' This runs on every keystroke, so typing 8088 writes 8, 80, 808 and 8088 in turn.
-            ' Non-numeric text or values below 1 become 1, e.g. "abc" shows 1.
-            If Err.Number <> 0 Or i < 1 Then i = 1
-            tbxPort.Text = i
-            Port = i
+            ' Non-numeric text is left for tbxPort_Validating to reject, and the setter stores
+            ' 8088 for values below 1.
+            If Err.Number = 0 Then
+                tbxPort.Text = i
+                Port = i
+            End If
 
             ChangeLock = ""
         End If

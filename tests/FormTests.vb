@@ -92,9 +92,9 @@ Public Class FormTests
             form.sslp.Text = "18453"
             form.tbxAppPath.Text = folder
             form.tbxVirtPath.Text = "\app"
-            ' a port that is no number becomes 1
+            ' a port that is no number is left for Validating and not stored
             form.tbxPort.Text = "abc"
-            Assert.Equal("1", form.tbxPort.Text)
+            Assert.Equal({"abc", 18090}, {form.tbxPort.Text, Stored("Port")})
             form.tbxPort.Text = "18090"
             ' leaving the boxes saves the SSL port, which has no TextChanged handler
             form.ValidateChildren()
