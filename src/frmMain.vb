@@ -138,6 +138,7 @@ Public Class frmMain
                     LinkLabel2.Visible = False
                 End If
             Else
+                LinkLabel1.Text = ""
                 LinkLabel1.Visible = True
                 LinkLabel2.Visible = False
             End If
