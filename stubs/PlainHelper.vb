@@ -14,12 +14,19 @@ Public Class PlainHelper
     ''' <summary>
     ''' Writes the value under HKEY_CURRENT_USER\keyPath and, when elevated, under
     ''' HKEY_LOCAL_MACHINE\keyPath, creating the keys. An Integer is stored as a number, a String
-    ''' as a string. Every caller passes False for hklmOnly; True is not written.
+    ''' as a string, and the keys are closed again. Every caller passes False for hklmOnly; True
+    ''' is not written.
     ''' </summary>
     Public Shared WriteOnly Property RegistryValueHKLM_and_HKCU(keyPath As String, valueName As String, hklmOnly As Boolean) As Object
         Set(value As Object)
-            Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyPath).SetValue(valueName, value)
-            If IsElevated Then Microsoft.Win32.Registry.LocalMachine.CreateSubKey(keyPath).SetValue(valueName, value)
+            Using key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyPath)
+                key.SetValue(valueName, value)
+            End Using
+            If IsElevated Then
+                Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(keyPath)
+                    key.SetValue(valueName, value)
+                End Using
+            End If
         End Set
     End Property
 
