@@ -459,12 +459,11 @@ Public Class frmMain
             ' Cancelling returns an empty collection, and indexing it raises. Resume Next then
             ' leaves cert as Nothing.
             cert = Security.Cryptography.X509Certificates.X509Certificate2UI.SelectFromCollection(store.Certificates, "Select SSL Certificate", "Select a certificate from the following list to be used as SSL certificate", Security.Cryptography.X509Certificates.X509SelectionFlag.SingleSelection)(0)
-            Dim retval = cert
 
             store.Close()
             store = Nothing
 
-            Return retval
+            Return cert
         End Get
     End Property
 
