@@ -12,12 +12,12 @@ Public Class Server
     Private httpListener As TcpListener
     Private sslListener As TcpListener
 
-    Public Sub New(port As Integer, virtualPath As String, physicalPath As String, sslPort As Integer, certificate As String)
+    Public Sub New(port As Integer, virtualPath As String, physicalPath As String, sslPort As Integer, certificateHashOrSerial As String)
         Me.port = port
         Me.virtualPath = virtualPath
         Me.physicalPath = physicalPath
         Me.sslPort = sslPort
-        certificateHashOrSerial = certificate
+        Me.certificateHashOrSerial = certificateHashOrSerial
     End Sub
 
     Public Shared Function CertificateExists(hashOrSerial As String) As Boolean
