@@ -60,12 +60,12 @@ Public Class CertificateCreator
             Next
         End If
         For Each location In {StoreLocation.CurrentUser, StoreLocation.LocalMachine}
-            Dim store As New X509Store(StoreName.My, location)
-            store.Open(OpenFlags.ReadOnly)
-            For Each certificate In store.Certificates
-                If Matches(certificate, hashOrSerial) Then Return certificate
-            Next
-            store.Close()
+            Using store As New X509Store(StoreName.My, location)
+                store.Open(OpenFlags.ReadOnly)
+                For Each certificate In store.Certificates
+                    If Matches(certificate, hashOrSerial) Then Return certificate
+                Next
+            End Using
         Next
         Return Nothing
     End Function
